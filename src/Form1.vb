@@ -38,6 +38,7 @@ Public Class Form1
             Else
                 Pesquisar = "Não"
                 lblBuscar.Text = "Buscar: " + My.Settings.BuscandoVenda
+                formBancoDados.Show()
             End If
 
             ' Collected error text is cleared on every start. The checkbox starts unchecked, so
@@ -71,6 +72,14 @@ Public Class Form1
         Return False
     End Function
 
+    ''' <summary>
+    ''' Loads the saved settings, so those that no screen sets (Usar_BancoDados_Diferentes,
+    ''' MonitorarCardapio) are read from the saved file.
+    ''' </summary>
+    Private Sub CarregarConfiguracoesTextBoxPDV()
+        My.Settings.Reload()
+    End Sub
+
     Private Sub IniciarAplicativo()
         iniciarBanco()
     End Sub
@@ -90,9 +99,9 @@ Public Class Form1
         End If
     End Function
     Private Sub MinimizarRelogio()
+        Me.ShowInTaskbar = False
         Me.Hide()
         NotifyIcon1.ShowBalloonTip(500)
-        Me.ShowInTaskbar = False
     End Sub
     Private Function CarregarDadosEmpresaAoIniciar()
         Dim CodigoEmpresa As Integer = 1

@@ -1,0 +1,46 @@
+Imports System.IO
+Imports EmailAutomatico
+Imports Xunit
+Imports EmailAutomatico.My
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class AcessoBancoDadosTests
+
+    Public Sub New()
+        Directory.SetCurrentDirectory(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "EmailAutomatico.Tests")).FullName)
+    End Sub
+
+    <Fact>
+    Public Sub GravarEscreveOArquivoCriptografadoQueOProgramaLeDeVolta()
+        Dim tela As New formBancoDados
+        tela.Show()
+        tela.txbLocalServidor.Text = "localhost"
+        tela.txbNomeBancoDados.Text = "banco_teste"
+        tela.txbUsuarioBancoDados.Text = "usuário"
+        tela.txbSenhaBancoDados.Text = ""
+        tela.btnGravar.PerformClick()
+        tela.Dispose()
+
+        Dim linhas = File.ReadAllLines("C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt")
+        Assert.Equal(4, linhas.Length)
+        Assert.DoesNotContain("localhost", linhas)
+        Assert.DoesNotContain("banco_teste", linhas)
+        Assert.DoesNotContain("", linhas)
+
+        Settings.Local_Servidor = "outro"
+        Settings.Nome_Banco = "outro"
+        Settings.Usuario_Banco = "outro"
+        Settings.Senha_Banco = "outro"
+        Assert.True(tela.DescriptografarAcessobancoDados())
+        Assert.Equal({"localhost", "banco_teste", "usuário", ""},
+                     {Settings.Local_Servidor, Settings.Nome_Banco, Settings.Usuario_Banco, Settings.Senha_Banco})
+    End Sub
+
+    <Fact>
+    Public Sub SemArquivoDeAcessoNadaELido()
+        File.Delete("C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt")
+        Assert.False(New formBancoDados().DescriptografarAcessobancoDados())
+    End Sub
+
+End Class
