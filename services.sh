@@ -1,5 +1,6 @@
 # Starts what EmailAutomatico needs here, for start.sh and test.sh (sourced, from the checkout's
-# root): a display, PostgreSQL with the program's database, and the stand-ins in stubs/.
+# root): a display, PostgreSQL with the program's database, and the stand-ins in stubs/ (taskkill
+# first on PATH).
 # Database, user and password: emailautomatico (the tests use emailautomatico_teste).
 
 if [ -z "${DISPLAY:-}" ]; then
@@ -15,6 +16,8 @@ preparar_banco() {
         PGPASSWORD="$1" psql -q -h 127.0.0.1 -U "$1" -d "$1" -v ON_ERROR_STOP=1 -f src/Banco/schema.sql
     fi
 }
+
+export PATH="$PWD/stubs/taskkill:$PATH"
 
 pkill -f 'SqlServer.dll' || true
 dotnet stubs/SqlServer/bin/Release/net10.0/SqlServer.dll > /tmp/emailautomatico-sqlserver.log 2>&1 &

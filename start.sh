@@ -5,9 +5,18 @@ set -e
 cd "$(dirname "$0")"
 dotnet build -c Release src/EmailAutomatico.vbproj
 dotnet build -c Release stubs/SqlServer/SqlServer.vbproj
+dotnet build -c Release stubs/Ajudante/Ajudante.vbproj
 source services.sh
 preparar_banco emailautomatico
 pgrep -x trayer >/dev/null || { trayer --edge top --align right --widthtype request --height 24 >/dev/null 2>&1 & }
-mkdir -p run
+# The helper programs' stand-ins, in run/'s folders named C:\Taltedex_\exeSatBelsaRia\ and
+# C:\Taltedex_\exeImpressaoBelsaRia\. Mono starts a program at C:\... from /..., hence the links.
+mkdir -p run /Taltedex_
+for ajudante in exeSatBelsaRia/SatBelsaRia exeImpressaoBelsaRia/ImpressaoBelsaRia; do
+    pasta="run/C:\\Taltedex_\\${ajudante%/*}\\"
+    mkdir -p "$pasta"
+    [ -e "$pasta/${ajudante#*/}.exe" ] || cp stubs/Ajudante/bin/Release/net48/Ajudante.exe "$pasta/${ajudante#*/}.exe"
+    ln -sfn "$PWD/$pasta" "/Taltedex_/${ajudante%/*}"
+done
 cd run
 exec mono ../src/bin/Release/net48/EmailAutomatico.exe

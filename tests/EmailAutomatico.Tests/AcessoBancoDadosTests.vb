@@ -3,8 +3,6 @@ Imports EmailAutomatico
 Imports Xunit
 Imports EmailAutomatico.My
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class AcessoBancoDadosTests
 
     Public Sub New()
