@@ -1,7 +1,8 @@
 # Starts what EmailAutomatico needs here, for start.sh and test.sh (sourced, from the checkout's
 # root): a display, PostgreSQL with the program's database, and the stand-ins in stubs/ (taskkill
 # first on PATH).
-# Database, user and password: emailautomatico (the tests use emailautomatico_teste).
+# Database, user and password: emailautomatico (the tests use emailautomatico_teste). The caller
+# sets CAIXA_SAIDA, the outbox file.
 
 if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:99
@@ -18,7 +19,12 @@ preparar_banco() {
 }
 
 export PATH="$PWD/stubs/taskkill:$PATH"
+# The browser engine's stand-in for Mono's WebBrowser; the program reaches the mail form's
+# stand-in as its proxy (http_proxy, set for the program alone), which delivers to $CAIXA_SAIDA.
+export MONO_BROWSER_ENGINE=webkit MONO_PATH="$PWD/stubs/MonoWebKit/bin/Release/net48"
+PROXY_FORMULARIO=http://127.0.0.1:8080
 
-pkill -f 'SqlServer.dll' || true
+pkill -f 'SqlServer.dll|FormularioEmail.dll' || true
 dotnet stubs/SqlServer/bin/Release/net10.0/SqlServer.dll > /tmp/emailautomatico-sqlserver.log 2>&1 &
+dotnet stubs/FormularioEmail/bin/Release/net10.0/FormularioEmail.dll "$CAIXA_SAIDA" > /tmp/emailautomatico-formulario.log 2>&1 &
 sleep 1

@@ -6,6 +6,10 @@ cd "$(dirname "$0")"
 dotnet build -c Release src/EmailAutomatico.vbproj
 dotnet build -c Release stubs/SqlServer/SqlServer.vbproj
 dotnet build -c Release stubs/Ajudante/Ajudante.vbproj
+dotnet build -c Release stubs/MonoWebKit/MonoWebKit.vbproj
+dotnet build -c Release stubs/FormularioEmail/FormularioEmail.vbproj
+mkdir -p run
+CAIXA_SAIDA="$PWD/run/caixa-de-saida.txt"
 source services.sh
 preparar_banco emailautomatico
 pgrep -x trayer >/dev/null || { trayer --edge top --align right --widthtype request --height 24 >/dev/null 2>&1 & }
@@ -19,4 +23,4 @@ for ajudante in exeSatBelsaRia/SatBelsaRia exeImpressaoBelsaRia/ImpressaoBelsaRi
     ln -sfn "$PWD/$pasta" "/Taltedex_/${ajudante%/*}"
 done
 cd run
-exec mono ../src/bin/Release/net48/EmailAutomatico.exe
+http_proxy=$PROXY_FORMULARIO exec mono ../src/bin/Release/net48/EmailAutomatico.exe

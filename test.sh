@@ -2,7 +2,10 @@
 # Builds EmailAutomatico, its tests and the stand-ins, starts what the tests need and runs them.
 set -e
 cd "$(dirname "$0")"
-dotnet build -c Release stubs/SqlServer/SqlServer.vbproj
+for projeto in stubs/SqlServer stubs/MonoWebKit stubs/FormularioEmail tests/EmailAutomatico.Tests; do
+    dotnet build -c Release "$projeto"
+done
+export CAIXA_SAIDA=$(mktemp)
 source services.sh
 preparar_banco emailautomatico_teste
-XDG_DATA_HOME=$(mktemp -d) dotnet test -c Release tests/EmailAutomatico.Tests
+XDG_DATA_HOME=$(mktemp -d) http_proxy=$PROXY_FORMULARIO dotnet test -c Release --no-build tests/EmailAutomatico.Tests

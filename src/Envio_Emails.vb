@@ -423,7 +423,7 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
             ' The field shows HTML, so CRLF line breaks become <br />.
             FormEnvioEmail.WebBrowser1.Document.GetElementById("mensagem").SetAttribute("value", mensagem.Replace(vbCrLf, "<br />"))
 
-            FormEnvioEmail.WebBrowser1.Document.GetElementById("btnEnviar").Focus()
+            FormEnvioEmail.WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("focus")
             FormEnvioEmail.ShowDialog()
             Return True
         Else

@@ -57,7 +57,7 @@ Public Class FormEnvioEmail
             ' The form field receives line breaks as "<br />" markup.
             WebBrowser1.Document.GetElementById("mensagem").SetAttribute("value", resultEmail.Replace(vbCrLf, "<br />"))
 
-            WebBrowser1.Document.GetElementById("btnEnviar").Focus()
+            WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("focus")
             WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("click")
             ' This blocks the UI thread for 5 seconds, and then the blank form is reloaded for the
             ' next send.
