@@ -13,6 +13,7 @@ Public Class FormEnvioEmail
     Private Sub Sair()
         Try
             WebBrowser1.Navigate("http://envio.example/central/formulario.html")
+            Me.Close()
             Me.Dispose()
         Catch ex As Exception
 

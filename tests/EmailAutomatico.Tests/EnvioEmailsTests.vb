@@ -92,8 +92,26 @@ Public Class EnvioEmailsTests
         Assert.Equal("", Envio_Emails.check_Emails)
     End Sub
 
+    ' Runs on a thread of its own, with a message queue and a FormEnvioEmail of its own.
     <Fact>
     Public Sub NoModoDepuracaoOEmailEEnviadoPelaTelaEOTextoVaiParaOArquivo()
+        Dim falha As Exception = Nothing
+        Dim tarefa As New Threading.Thread(
+            Sub()
+                Try
+                    Depurar()
+                Catch ex As Exception
+                    falha = ex
+                End Try
+            End Sub)
+        tarefa.Start()
+        tarefa.Join()
+        If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
+    End Sub
+
+    Private Sub Depurar()
+        Dim principal As New Form1
+        principal.Show()
         Fila(1, "Relatório", "Olá", "SoftwareHouse", "", "")
         principal.cbxMensagemErros.Checked = True
         Dim tela = Application.OpenForms.OfType(Of FormTelaFuncao).Single()
@@ -117,6 +135,7 @@ Public Class EnvioEmailsTests
         While Now < fim
             Application.DoEvents()
         End While
+        Assert.True(principal.Enabled)
         principal.cbxMensagemErros.Checked = False
 
         Assert.Equal("suporte@software.example|Software Ltda|Relatório", campos)
@@ -128,6 +147,7 @@ Public Class EnvioEmailsTests
         Assert.Contains("SELECT cod,NomeFantasia,Email FROM tblSoftwereHouse", texto)
         Assert.Contains("UPDATE tblEmail_a_Enviar SET Situacao='Enviado' WHERE id=@id", texto)
         Assert.True(tela.IsDisposed)
+        principal.Dispose()
     End Sub
 
 End Class
