@@ -57,8 +57,12 @@ Public Class BancoDadosTests
     <InlineData(Banco, "errada", "Não foi possivel conectar ao banco de dados, erro: ")>
     <InlineData("banco_que_nao_existe", Banco, "Não foi possivel conectar ao banco de dados, erro: ")>
     Public Sub TestarMostraSeOBancoConecta(banco As String, senha As String, esperado As String)
-        Dim tela = TelaBanco(banco, senha)
-        Assert.StartsWith(esperado, Mensagem(Sub() tela.Button1.PerformClick()))
+        NumaThread(
+            Sub()
+                Dim tela = TelaBanco(banco, senha)
+                Assert.StartsWith(esperado, Mensagem(Sub() tela.Button1.PerformClick()))
+                tela.Dispose()
+            End Sub)
     End Sub
 
 End Class

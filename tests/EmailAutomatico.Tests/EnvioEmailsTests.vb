@@ -92,21 +92,9 @@ Public Class EnvioEmailsTests
         Assert.Equal("", Envio_Emails.check_Emails)
     End Sub
 
-    ' Runs on a thread of its own, with a message queue and a FormEnvioEmail of its own.
     <Fact>
     Public Sub NoModoDepuracaoOEmailEEnviadoPelaTelaEOTextoVaiParaOArquivo()
-        Dim falha As Exception = Nothing
-        Dim tarefa As New Threading.Thread(
-            Sub()
-                Try
-                    Depurar()
-                Catch ex As Exception
-                    falha = ex
-                End Try
-            End Sub)
-        tarefa.Start()
-        tarefa.Join()
-        If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
+        NumaThread(AddressOf Depurar)
     End Sub
 
     Private Sub Depurar()

@@ -56,6 +56,23 @@ Module Programa
         Return texto
     End Function
 
+    ' Runs the steps on a thread of its own, with its own message queue and default forms: under
+    ' Mono a modal loop on a thread that ran other tests' forms may end at once.
+    Public Sub NumaThread(passos As Action)
+        Dim falha As Exception = Nothing
+        Dim tarefa As New Threading.Thread(
+            Sub()
+                Try
+                    passos()
+                Catch ex As Exception
+                    falha = ex
+                End Try
+            End Sub)
+        tarefa.Start()
+        tarefa.Join()
+        If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
+    End Sub
+
     Public Sub FecharTelas()
         For Each tela In Application.OpenForms.Cast(Of Form).ToList()
             tela.Dispose()
