@@ -27,4 +27,7 @@ PROXY_FORMULARIO=http://127.0.0.1:8080
 pkill -f 'SqlServer.dll|FormularioEmail.dll' || true
 dotnet stubs/SqlServer/bin/Release/net10.0/SqlServer.dll > /tmp/emailautomatico-sqlserver.log 2>&1 &
 dotnet stubs/FormularioEmail/bin/Release/net10.0/FormularioEmail.dll "$CAIXA_SAIDA" > /tmp/emailautomatico-formulario.log 2>&1 &
-sleep 1
+for _ in $(seq 100); do
+    { : < /dev/tcp/127.0.0.1/1433 && : < /dev/tcp/127.0.0.1/8080; } 2>/dev/null && break
+    sleep 0.2
+done
