@@ -6,7 +6,7 @@ Imports EmailAutomatico.My
 Public Class AcessoBancoDadosTests
 
     Public Sub New()
-        Directory.SetCurrentDirectory(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "EmailAutomatico.Tests")).FullName)
+        NovaPastaDeTrabalho()
     End Sub
 
     <Fact>
@@ -20,7 +20,7 @@ Public Class AcessoBancoDadosTests
         tela.btnGravar.PerformClick()
         tela.Dispose()
 
-        Dim linhas = File.ReadAllLines("C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt")
+        Dim linhas = File.ReadAllLines(ArquivoAcesso)
         Assert.Equal(4, linhas.Length)
         Assert.DoesNotContain("localhost", linhas)
         Assert.DoesNotContain("banco_teste", linhas)
@@ -37,7 +37,6 @@ Public Class AcessoBancoDadosTests
 
     <Fact>
     Public Sub SemArquivoDeAcessoNadaELido()
-        File.Delete("C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt")
         Assert.False(New formBancoDados().DescriptografarAcessobancoDados())
     End Sub
 
