@@ -6,7 +6,12 @@
 
 if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:99
-    [ -e /tmp/.X11-unix/X99 ] || { Xvfb :99 -screen 0 1024x768x24 >/dev/null 2>&1 & sleep 2; }
+    # A socket or lock left by a server that no longer runs does not count; wait until it is ready.
+    if ! kill -0 "$(tr -d ' ' < /tmp/.X99-lock 2>/dev/null)" 2>/dev/null; then
+        pronto=$(mktemp)
+        Xvfb :99 -screen 0 1024x768x24 -displayfd 3 3>"$pronto" >/tmp/emailautomatico-xvfb.log 2>&1 &
+        for _ in $(seq 100); do [ -s "$pronto" ] && break; sleep 0.2; done
+    fi
 fi
 
 pg_lsclusters -h | grep -q online || pg_ctlcluster "$(pg_lsclusters -h | awk '{print $1; exit}')" main start
