@@ -7,7 +7,7 @@
 if [ -z "${DISPLAY:-}" ]; then
     export DISPLAY=:99
     # A socket or lock left by a server that no longer runs does not count; wait until it is ready.
-    if ! kill -0 "$(tr -d ' ' < /tmp/.X99-lock 2>/dev/null)" 2>/dev/null; then
+    if ! pgrep -f '^Xvfb :99 ' >/dev/null; then
         pronto=$(mktemp)
         Xvfb :99 -screen 0 1024x768x24 -displayfd 3 3>"$pronto" >/tmp/emailautomatico-xvfb.log 2>&1 &
         for _ in $(seq 100); do [ -s "$pronto" ] && break; sleep 0.2; done
