@@ -15,7 +15,7 @@ preparar_banco emailautomatico
 pgrep -x trayer >/dev/null || { trayer --edge top --align right --widthtype request --height 24 >/dev/null 2>&1 & }
 # The helper programs' stand-ins, in run/'s folders named C:\Taltedex_\exeSatBelsaRia\ and
 # C:\Taltedex_\exeImpressaoBelsaRia\. Mono starts a program at C:\... from /..., hence the links.
-mkdir -p run /Taltedex_
+mkdir -p /Taltedex_
 for ajudante in exeSatBelsaRia/SatBelsaRia exeImpressaoBelsaRia/ImpressaoBelsaRia; do
     pasta="run/C:\\Taltedex_\\${ajudante%/*}\\"
     mkdir -p "$pasta"

@@ -36,7 +36,7 @@ Public Class EnvioEmailsTests
     End Sub
 
     Private Function Situacoes() As String
-        Using con As New SqlClient.SqlConnection("server = localhost;database = " & Banco & "; uid = " & Banco & "; pwd = " & Banco),
+        Using con As New SqlClient.SqlConnection(Conexao),
               cmd As New SqlClient.SqlCommand("SELECT id, Situacao FROM tblEmail_a_Enviar ORDER BY id", con)
             con.Open()
             Dim linhas As New List(Of String)

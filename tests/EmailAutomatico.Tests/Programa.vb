@@ -11,6 +11,7 @@ Module Programa
 
     Public Const Banco As String = "emailautomatico_teste"
     Public Const ArquivoAcesso As String = "C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt"
+    Public Const Conexao As String = "server = localhost;database = " & Banco & "; uid = " & Banco & "; pwd = " & Banco
 
     Public Sub NovaPastaDeTrabalho()
         Directory.SetCurrentDirectory(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "EmailAutomatico.Tests")).FullName)
@@ -18,7 +19,7 @@ Module Programa
     End Sub
 
     Public Sub Executar(ParamArray comandos As String())
-        Using con As New SqlConnection("server = localhost;database = " & Banco & "; uid = " & Banco & "; pwd = " & Banco)
+        Using con As New SqlConnection(Conexao)
             con.Open()
             For Each comando In comandos
                 Using cmd As New SqlCommand(comando, con)
