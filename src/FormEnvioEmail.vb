@@ -13,8 +13,8 @@ Public Class FormEnvioEmail
     Private Sub Sair()
         Try
             WebBrowser1.Navigate("http://envio.example/central/formulario.html")
+            ' Closing hides the dialog and keeps its browser, on the blank form, for the next send.
             Me.Close()
-            Me.Dispose()
         Catch ex As Exception
 
         End Try

@@ -101,17 +101,17 @@ Public Class EnvioEmailsTests
         Dim principal As New Form1
         principal.Show()
         Fila(1, "Relatório", "Olá", "SoftwareHouse", "", "")
+        Fila(2, "Pedido", "Olá", "Cliente", "", "10")
         principal.cbxMensagemErros.Checked = True
         Dim tela = Application.OpenForms.OfType(Of FormTelaFuncao).Single()
-        Dim campos As String = Nothing
+        Dim campos As New List(Of String)
         Dim relogio As New Timer With {.Interval = 200}
         AddHandler relogio.Tick,
             Sub()
                 Dim envio = Application.OpenForms.OfType(Of FormEnvioEmail).FirstOrDefault(Function(f) f.Visible)
                 If envio Is Nothing Then Return
-                relogio.Stop()
                 Dim pagina = envio.WebBrowser1.Document
-                campos = String.Join("|", {"emaildestino", "nome", "assunto"}.Select(Function(id) pagina.GetElementById(id).GetAttribute("value")))
+                campos.Add(String.Join("|", {"emaildestino", "nome", "assunto"}.Select(Function(id) pagina.GetElementById(id).GetAttribute("value"))))
                 envio.btnEnviar.PerformClick()
                 envio.btnSair.PerformClick()
             End Sub
@@ -126,9 +126,15 @@ Public Class EnvioEmailsTests
         Assert.True(principal.Enabled)
         principal.cbxMensagemErros.Checked = False
 
-        Assert.Equal("suporte@software.example|Software Ltda|Relatório", campos)
-        Assert.Equal("suporte@software.example|Software Ltda|Relatório", Entregues().Single().Substring(0, Entregues().Single().LastIndexOf("|")))
-        Assert.Equal("1 Enviado", Situacoes())
+        ' After the first dialog's Sair the next e-mail still opens pre-filled, and once the
+        ' box is unticked a newly queued one is sent.
+        Fila(3, "Depois", "Olá", "SoftwareHouse", "", "")
+        Envio_Emails.verificar_Lista_emails_a_Ser_enviados()
+
+        Dim enviados = {"suporte@software.example|Software Ltda|Relatório", "cliente@cliente.example|Cliente Ação|Pedido"}
+        Assert.Equal(enviados, campos)
+        Assert.Equal(enviados.Concat({"suporte@software.example|Software Ltda|Depois"}), Entregues().Select(Function(e) e.Substring(0, e.LastIndexOf("|"))))
+        Assert.Equal("1 Enviado, 2 Enviado, 3 Enviado", Situacoes())
         Dim texto = File.ReadAllText("C:\Taltedex_\exeEmailAutomatico\MensagemTeste.txt")
         Assert.Contains("verificar_Lista_emails_a_Ser_enviados:", texto)
         Assert.Contains("FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'", texto)
