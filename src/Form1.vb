@@ -307,6 +307,9 @@ Public Class Form1
     Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
         Me.Show()
         Me.ShowInTaskbar = True
+        ' Under Mono, a form whose ShowInTaskbar changed while it loaded or was hidden has no
+        ' window until its handle is asked for, so Show() alone shows nothing.
+        If Not IsHandleCreated Then CreateHandle()
     End Sub
 
     Private Sub btnMini_Click(sender As Object, e As EventArgs) Handles btnMini.Click

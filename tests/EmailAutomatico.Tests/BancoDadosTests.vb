@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports EmailAutomatico
 Imports Xunit
 
@@ -30,6 +31,21 @@ Public Class BancoDadosTests
         Assert.Equal(Color.Blue, principal.lblConexao.ForeColor)
         Assert.Equal("Padaria São João - AB.123/0001-CD", principal.lblRasaoEmpresa.Text)
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is formBancoDados)
+    End Sub
+
+    <Fact>
+    Public Sub OIconeDaBandejaMostraDeNovoOFormMinimizado()
+        TelaBanco(Banco, Banco).btnGravar.PerformClick()
+        FecharTelas()
+        principal.Show()
+        Dim icone = GetType(Form1).GetMethod("NotifyIcon1_MouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+
+        For Each vez In {1, 2}
+            icone.Invoke(principal, {Nothing, Nothing})
+            Assert.True(principal.Visible AndAlso principal.IsHandleCreated)
+            principal.btnMini.PerformClick()
+            Assert.False(principal.Visible)
+        Next
     End Sub
 
     <Fact>
