@@ -8,6 +8,9 @@ Partial Class Form1
         Try
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
+                ' Mono's NotifyIcon(container) does not join components. Left to its finalizer,
+                ' the tray icon holds the process open after the exit.
+                NotifyIcon1.Dispose()
             End If
         Finally
             MyBase.Dispose(disposing)

@@ -49,6 +49,19 @@ Public Class BancoDadosTests
     End Sub
 
     <Fact>
+    Public Sub SairSistemaFechaAsTelasETiraOIconeDaBandeja()
+        NumaThread(
+            Sub()
+                Dim principal As New Form1
+                principal.Show()
+                Dim icone = False
+                AddHandler principal.NotifyIcon1.Disposed, Sub() icone = True
+                Application.OpenForms.OfType(Of formBancoDados).Single().btnSairSistema.PerformClick()
+                Assert.True(principal.IsDisposed AndAlso icone)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub IniciarComSenhaErradaMostraDesconectado()
         TelaBanco(Banco, "errada").btnGravar.PerformClick()
         FecharTelas()
