@@ -128,21 +128,21 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
                     End If
                 End If
                 ' Nothing is sent when the queue cannot be read.
+                conna.Dispose()
                 check_Emails = ""
                 Return False
             End Try
 
             For h As Integer = 0 To (ds.Tables("tblEmail_a_Enviar").Rows.Count - 1)
 
-                ' A NULL in any of these columns fails the conversion to String. The outer Catch
-                ' then ends the whole run, so later rows stay unsent.
-                varId = ds.Tables("tblEmail_a_Enviar").Rows(h)("id")
-                varTipoUso = ds.Tables("tblEmail_a_Enviar").Rows(h)("Tipo_Uso")
-                varAssuntoEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("assunto_Email")
-                varMsgEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("Mensagem_Email")
-                varTipoEnvio_Email = ds.Tables("tblEmail_a_Enviar").Rows(h)("Selecionar_Email")
-                varFuncao_tblEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("Funcao")
-                varcodCliente = ds.Tables("tblEmail_a_Enviar").Rows(h)("Cod_cliente")
+                ' A NULL in any of these columns is read as an empty string.
+                varId = ds.Tables("tblEmail_a_Enviar").Rows(h)("id") & ""
+                varTipoUso = ds.Tables("tblEmail_a_Enviar").Rows(h)("Tipo_Uso") & ""
+                varAssuntoEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("assunto_Email") & ""
+                varMsgEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("Mensagem_Email") & ""
+                varTipoEnvio_Email = ds.Tables("tblEmail_a_Enviar").Rows(h)("Selecionar_Email") & ""
+                varFuncao_tblEmail = ds.Tables("tblEmail_a_Enviar").Rows(h)("Funcao") & ""
+                varcodCliente = ds.Tables("tblEmail_a_Enviar").Rows(h)("Cod_cliente") & ""
 
                 ' Text of 4999 characters or more gets an extra "..." line. Shorter text is sent
                 ' as stored.
@@ -241,6 +241,9 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
                         End If
                     End If
 
+                    ' The row stays 'Aguardando' and the run goes on with the next one.
+                    conni.Dispose()
+                    Continue For
                 End Try
 
                 Dim totalEnviado As Integer = 0
@@ -250,8 +253,8 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
 
                     Dim codigoUnico As String = ds2.Tables(busca).Rows(i)(codigo)
                     Dim nomeCliente As String = ds2.Tables(busca).Rows(i)(nome)
-                    ' A NULL EmailCliente throws here. An empty email is skipped below.
-                    Dim emailCliente As String = ds2.Tables(busca).Rows(i)(colunaEmail)
+                    ' A NULL EmailCliente is read as empty and skipped below, like an empty one.
+                    Dim emailCliente As String = ds2.Tables(busca).Rows(i)(colunaEmail) & ""
 
                     totalEnviado = totalEnviado + 1
 

@@ -291,7 +291,7 @@ Public Class Form1
             Dim Arquivo As String = Replace(ArquivoName, "" & Pasta & "", "")
             Execultavel = Replace(Arquivo, ".exe", "")
             Dim ArquivoSemExtensao As String = Replace(ArquivoName, ".exe", "")
-            KillExecultavel(ArquivoSemExtensao)
+            KillExecultavel(IO.Path.GetFileName(ArquivoSemExtensao))
         Next
         Return Execultavel
     End Function
@@ -303,6 +303,7 @@ Public Class Form1
         pp.Start()
         ' Blocks the calling thread until taskkill finishes.
         pp.WaitForExit()
+        pp.Dispose()
     End Sub
     Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
         Me.Show()

@@ -23,12 +23,16 @@ Public Class FormEnvioEmail
     Private Sub btnEnviar_Click(sender As Object, e As EventArgs) Handles btnEnviar.Click
 
         Try
-            ' This needs the form page to be loaded already, and any error is ignored.
+            ' This needs the form page to be loaded already.
             WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("click")
-            Threading.Thread.Sleep(5000)
+            ' Waits 5 seconds, handling messages every 0.1 s so that the browser can submit the form.
+            For espera As Integer = 1 To 50
+                Application.DoEvents()
+                Threading.Thread.Sleep(100)
+            Next
             WebBrowser1.Navigate("http://envio.example/central/formulario.html")
         Catch ex As Exception
-
+            MsgBox("Não foi possivel enviar o email, erro: " + vbCrLf + ex.ToString, MsgBoxStyle.Information, "Erro ao Enviar")
         End Try
     End Sub
 
@@ -60,9 +64,12 @@ Public Class FormEnvioEmail
 
             WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("focus")
             WebBrowser1.Document.GetElementById("btnEnviar").InvokeMember("click")
-            ' This blocks the UI thread for 5 seconds, and then the blank form is reloaded for the
-            ' next send.
-            Threading.Thread.Sleep(5000)
+            ' Waits 5 seconds, handling messages every 0.1 s so that the browser can submit the
+            ' form, and then the blank form is reloaded for the next send.
+            For espera As Integer = 1 To 50
+                Application.DoEvents()
+                Threading.Thread.Sleep(100)
+            Next
             WebBrowser1.Navigate("http://envio.example/central/formulario.html")
             Return True
         Catch ex As Exception

@@ -9,7 +9,7 @@ Module IniciarSQL
     Private resultado As MsgBoxResult
     Private incluindo As Boolean
     Private strCmdSalvar As String
-    Dim mySC As ServiceController
+    Dim mySC As New ServiceController("MSSQLSERVER")
     ''' <summary>
     ''' This is built once when the module starts, so later changes to the settings are not picked
     ''' up.

@@ -84,15 +84,19 @@ Public Class formBancoDados
     End Sub
 
     Private Sub btnGravar_Click(sender As Object, e As EventArgs) Handles btnGravar.Click
+        ' The file is written first, so a failure writing it leaves the settings as they were.
+        Try
+            RegistrarAcessoAoBanco()
+        Catch ex As Exception
+            MsgBox("Não foi possivel gravar o acesso ao banco de dados, erro: " + vbCrLf + ex.ToString, MsgBoxStyle.Information, "Erro ao Gravar")
+            Return
+        End Try
         My.Settings.Local_Servidor = txbLocalServidor.Text
         My.Settings.Nome_Banco = txbNomeBancoDados.Text
         My.Settings.Usuario_Banco = txbUsuarioBancoDados.Text
         My.Settings.Senha_Banco = txbSenhaBancoDados.Text
-        ' Settings are saved before the file is written, so a failure writing the file still
-        ' leaves them changed.
         My.Settings.Save()
 
-        RegistrarAcessoAoBanco()
         lblInforme.Visible = True
 
         lblInforme.Text = "Novo banco Gravado com sucesso! Click Reiniciar."

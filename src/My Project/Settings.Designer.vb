@@ -88,18 +88,6 @@ Namespace My
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("")>  _
-        Public Property Senha_Banco() As String
-            Get
-                Return CType(Me("Senha_Banco"),String)
-            End Get
-            Set
-                Me("Senha_Banco") = value
-            End Set
-        End Property
-
-        <Global.System.Configuration.UserScopedSettingAttribute(),  _
-         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
         Public Property BuscandoVenda() As String
             Get
                 Return CType(Me("BuscandoVenda"),String)

@@ -81,6 +81,10 @@ Namespace Mono.WebKit
         ' the form that holds it.
         Private elementos As New List(Of Dictionary(Of String, String))
         Private ultimo As Dictionary(Of String, String)
+        Private navegacoes As Integer
+        ' A hidden control of the page's thread (WinForms calls Load from the WebBrowser's
+        ' constructor), whose handle lasts when the WebBrowser's goes with its closed dialog.
+        Private controle As Global.System.Windows.Forms.Control
 
         Public Sub New()
             Instancia = New Objeto(GetType(Motor.IWebBrowser), AddressOf DoNavegador).GetTransparentProxy()
@@ -90,7 +94,11 @@ Namespace Mono.WebKit
 
         Private Function DoNavegador(nome As String, args As Object()) As Object
             Select Case nome
-                Case "Load", "get_Initialized"
+                Case "Load"
+                    controle = New Global.System.Windows.Forms.Control
+                    controle.CreateControl()
+                    Return True
+                Case "get_Initialized"
                     Return True
                 Case "get_Navigation"
                     Return navegacao
@@ -149,7 +157,9 @@ Namespace Mono.WebKit
             If Evento(nome) IsNot Nothing Then Evento(nome).DynamicInvoke(Instancia, e)
         End Sub
 
-        ' A submit button posts its form's named fields to the form's action.
+        ' A submit button posts its form's named fields to the form's action. As in a browser, the
+        ' fields are read at the click and the submission waits for the page's thread to handle its
+        ' messages; a navigation that starts before then replaces it.
         Private Sub Clicar(el As Dictionary(Of String, String))
             If Tipo(el) <> "submit" OrElse Not el.ContainsKey("form") Then Return
             Dim form = elementos(CInt(el("form")))
@@ -157,11 +167,16 @@ Namespace Mono.WebKit
                                              (e Is el OrElse Tipo(e) <> "submit" AndAlso Tipo(e) <> "button"))
             Dim corpo = String.Join("&", campos.Select(Function(e) Uri.EscapeDataString(e("name")) & "=" & Uri.EscapeDataString(If(e.ContainsKey("value"), e("value"), ""))))
             Dim acao = New Uri(New Uri(url), If(form.ContainsKey("action"), form("action"), url)).ToString()
-            If form.ContainsKey("method") AndAlso form("method").ToLower() = "post" Then
-                Carregar(acao, corpo)
-            Else
-                Carregar(acao.Split("?"c)(0) & "?" & corpo, Nothing)
-            End If
+            Dim vez = navegacoes
+            controle.BeginInvoke(New Action(
+                Sub()
+                    If vez <> navegacoes Then Return
+                    If form.ContainsKey("method") AndAlso form("method").ToLower() = "post" Then
+                        Carregar(acao, corpo)
+                    Else
+                        Carregar(acao.Split("?"c)(0) & "?" & corpo, Nothing)
+                    End If
+                End Sub))
         End Sub
 
         Private Shared Function Tipo(el As Dictionary(Of String, String)) As String
@@ -169,6 +184,7 @@ Namespace Mono.WebKit
         End Function
 
         Private Sub Carregar(endereco As String, corpo As String)
+            navegacoes += 1
             Dim inicio As New Motor.LoadStartedEventArgs(endereco, "")
             Disparar("LoadStarted", inicio)
             If inicio.Cancel Then Return

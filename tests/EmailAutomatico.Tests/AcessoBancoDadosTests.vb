@@ -33,6 +33,30 @@ Public Class AcessoBancoDadosTests
         Assert.True(tela.DescriptografarAcessobancoDados())
         Assert.Equal({"localhost", "banco_teste", "usuário", ""},
                      {Settings.Local_Servidor, Settings.Nome_Banco, Settings.Usuario_Banco, Settings.Senha_Banco})
+
+        ' The password is kept in the encrypted file alone, not in the saved settings.
+        Dim salvas = Directory.GetFiles(Environment.GetEnvironmentVariable("XDG_DATA_HOME"), "user.config", SearchOption.AllDirectories)
+        Assert.NotEmpty(salvas)
+        Assert.All(salvas, Sub(arquivo) Assert.DoesNotContain("Senha_Banco", File.ReadAllText(arquivo)))
+    End Sub
+
+    <Fact>
+    Public Sub GravarSemPoderEscreverOArquivoAvisaENaoMudaAsConfiguracoes()
+        Settings.Nome_Banco = "banco_teste"
+        ' A folder in the file's place makes the writer fail.
+        Directory.CreateDirectory(ArquivoAcesso)
+        Try
+            NumaThread(
+                Sub()
+                    Dim tela = TelaBanco("outro_banco", "outra")
+                    Assert.StartsWith("Não foi possivel gravar o acesso ao banco de dados, erro: ", Mensagem(Sub() tela.btnGravar.PerformClick()))
+                    Assert.False(tela.lblInforme.Visible)
+                    tela.Dispose()
+                End Sub)
+        Finally
+            Directory.Delete(ArquivoAcesso)
+        End Try
+        Assert.Equal("banco_teste", Settings.Nome_Banco)
     End Sub
 
     <Fact>

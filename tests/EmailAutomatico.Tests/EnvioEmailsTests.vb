@@ -18,7 +18,7 @@ Public Class EnvioEmailsTests
                  "INSERT INTO tblDadosEmpresa (CodigoEmpresa, RasaoSocial, CnpjEmpresa) VALUES (1, 'Padaria São João', '1')",
                  "INSERT INTO tblSoftwereHouse (cod, NomeFantasia, Email) VALUES (1, 'Software Ltda', 'suporte@software.example'), (2, 'Outra', 'outra@software.example')",
                  "INSERT INTO tblFuncionario (Cod, NomeFuncionario, Email, Permissao) VALUES (1, 'José', 'jose@empresa.example', 'Gerente'), (2, 'Maria', 'maria@empresa.example', 'Caixa'), (3, 'Sem Email', '', 'Gerente')",
-                 "INSERT INTO tblCliente (cod, NomeCliente, EmailCliente) VALUES (10, 'Cliente Ação', 'cliente@cliente.example'), (11, 'Cliente Sem Email', '')")
+                 "INSERT INTO tblCliente (cod, NomeCliente, EmailCliente) VALUES (10, 'Cliente Ação', 'cliente@cliente.example'), (11, 'Cliente Sem Email', ''), (12, 'Cliente Sem Cadastro', NULL)")
         TelaBanco(Banco, Banco).btnGravar.PerformClick()
         FecharTelas()
         File.WriteAllText(caixa, "")
@@ -57,7 +57,19 @@ Public Class EnvioEmailsTests
 
     <Fact>
     Public Sub OTimerEnviaCadaEmailDaFilaACadaDestinatarioCerto()
+        NumaThread(AddressOf EnviarAFila)
+    End Sub
+
+    ' Each send handles messages while it waits: the test thread's queue may still hold messages
+    ' for the forms that earlier tests disposed.
+    Private Sub EnviarAFila()
+        Dim principal As New Form1
+        principal.Show()
         Dim longa = "Relatório " & New String("x"c, 5000)
+        ' Read first: a row with no Funcao for a client with no e-mail, and one whose client
+        ' query fails. Neither stops the rows after them.
+        Executar("INSERT INTO tblEmail_a_Enviar (id, Tipo_Uso, assunto_Email, Mensagem_Email, Selecionar_Email, Cod_cliente, Situacao) VALUES (7, 'Aviso', 'Sem cadastro', 'Aviso', 'Cliente', '12', 'Aguardando')")
+        Fila(8, "Dois clientes", "Aviso", "Cliente", "", "10,11")
         Fila(1, "Relatório diário", "Olá, João!" & "' || chr(13) || chr(10) || '" & "Ação", "SoftwareHouse", "", "")
         Fila(2, "Só gerentes", "Aviso", "Funcao", "Gerente", "")
         Fila(3, "Todos", "Aviso", "Funcao", "Todos", "")
@@ -75,8 +87,9 @@ Public Class EnvioEmailsTests
         Assert.StartsWith("Ola, Joao!<br />Acao" & rodape, cartas(0).Split("|"c)(3))
         Assert.EndsWith("<br />Usuario logado: Automatico Sistema<br />Empresa: Padaria Sao Joao", cartas(0))
         Assert.StartsWith("Relatorio " & New String("x"c, 5000) & "<br />..." & rodape, cartas(4).Split("|"c)(3))
-        Assert.Equal("1 Enviado, 2 Enviado, 3 Enviado, 4 Enviado, 5 Aguardando, 6 Aguardando", Situacoes())
+        Assert.Equal("1 Enviado, 2 Enviado, 3 Enviado, 4 Enviado, 5 Aguardando, 6 Aguardando, 7 Aguardando, 8 Aguardando", Situacoes())
         Assert.Equal("", Settings.BuscandoVenda)
+        principal.Dispose()
     End Sub
 
     <Fact>
@@ -110,10 +123,13 @@ Public Class EnvioEmailsTests
             Sub()
                 Dim envio = Application.OpenForms.OfType(Of FormEnvioEmail).FirstOrDefault(Function(f) f.Visible)
                 If envio Is Nothing Then Return
+                ' Enviar handles messages while it waits, so the timer stays off until Sair.
+                relogio.Stop()
                 Dim pagina = envio.WebBrowser1.Document
                 campos.Add(String.Join("|", {"emaildestino", "nome", "assunto"}.Select(Function(id) pagina.GetElementById(id).GetAttribute("value"))))
                 envio.btnEnviar.PerformClick()
                 envio.btnSair.PerformClick()
+                relogio.Start()
             End Sub
         relogio.Start()
 

@@ -31,8 +31,13 @@ Public Class MonitorTests
 
     Private Function Rodando(nome As String) As Integer
         Threading.Thread.Sleep(1500)
-        Return Directory.GetDirectories("/proc").Count(
-            Function(p) File.Exists(p & "/cmdline") AndAlso File.ReadAllText(p & "/cmdline").Split(ChrW(0)).Any(Function(a) a.EndsWith("/" & nome & ".exe")))
+        Return Processos(nome).Length
+    End Function
+
+    ' The /proc folders of the helper's running processes.
+    Private Function Processos(nome As String) As String()
+        Return Directory.GetDirectories("/proc").Where(
+            Function(p) File.Exists(p & "/cmdline") AndAlso File.ReadAllText(p & "/cmdline").Split(ChrW(0)).Any(Function(a) a.EndsWith("/" & nome & ".exe"))).ToArray()
     End Function
 
     Private Sub Monitorar()
@@ -47,8 +52,11 @@ Public Class MonitorTests
 
         Monitorar()
         Assert.Equal({1, 1}, {Rodando("SatBelsaRia"), Rodando("ImpressaoBelsaRia")})
+        Dim antes = Processos("SatBelsaRia").Concat(Processos("ImpressaoBelsaRia")).ToArray()
         Monitorar()
         Assert.Equal({1, 1}, {Rodando("SatBelsaRia"), Rodando("ImpressaoBelsaRia")})
+        ' Each pass ends the helpers that run and starts them again.
+        Assert.DoesNotContain(antes, AddressOf Directory.Exists)
 
         principal.KillExecultavel("ImpressaoBelsaRia")
         Settings.MonitorarCardapio = ""

@@ -74,8 +74,9 @@ Module Programa
         If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
     End Sub
 
+    ' Those of this thread: disposing another thread's Form1 waits on its tray icon for ever.
     Public Sub FecharTelas()
-        For Each tela In Application.OpenForms.Cast(Of Form).ToList()
+        For Each tela In Application.OpenForms.Cast(Of Form).Where(Function(f) Not f.InvokeRequired).ToList()
             tela.Dispose()
         Next
     End Sub
