@@ -39,10 +39,10 @@ Module Envio_Emails
     ''' Built once when the module is first used, so later changes to these settings do not reach
     ''' strCon. The connections inside the functions read the settings again on each call.
     ''' </summary>
-    Dim strCon As String = ("server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco) & ""
+    Dim strCon As String = "server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco
     Dim con As New SqlConnection(strCon)
 
-    Dim strCon2 As String = ("server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco) & ""
+    Dim strCon2 As String = "server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco
     Dim con2 As New SqlConnection(strCon2)
 
 
@@ -147,7 +147,7 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
                 ' Text of 4999 characters or more gets an extra "..." line. Shorter text is sent
                 ' as stored.
                 If varMsgEmail.Length >= 4999 Then
-                    varMsgEmail = (varMsgEmail & vbCrLf & "...")
+                    varMsgEmail = varMsgEmail & vbCrLf & "..."
                 End If
 
 
@@ -346,7 +346,7 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
         End If
         con = New SqlConnection(strCon)
         Cmd = New SqlCommand(strCmdSalvar, con)
-        Cmd.Parameters.AddWithValue("@Padrao", CStr(Tipo_Uso) & "")
+        Cmd.Parameters.AddWithValue("@Padrao", Tipo_Uso & "")
 
         Try
             con.Open()
@@ -415,7 +415,7 @@ FROM tblEmail_a_Enviar WHERE Situacao='Aguardando'
 
 
         mensagem = Mensagem_Email & vbCrLf & vbCrLf & "Envio automatico do sistema" & vbCrLf & "Data: " & hoje &
-        " - Hora: " & horaatual & "" & vbCrLf & "Usuario logado: " & "Automatico Sistema" & vbCrLf & "Empresa: " & My.Settings.RasaoSocial & ""
+        " - Hora: " & horaatual & vbCrLf & "Usuario logado: " & "Automatico Sistema" & vbCrLf & "Empresa: " & My.Settings.RasaoSocial
 
         ' Debug mode fills the page in FormEnvioEmail and shows it modally. It returns True once
         ' the dialog closes, whatever the user did, so the row is marked Enviado.

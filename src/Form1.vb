@@ -105,11 +105,11 @@ Public Class Form1
     End Sub
     Private Function CarregarDadosEmpresaAoIniciar()
         Dim CodigoEmpresa As Integer = 1
-        Dim con_string As String = If("server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco + "", "")
-        Dim banco As String = If("server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";
-        uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco + "", "")
+        Dim con_string As String = "server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco
+        Dim banco As String = "server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";
+        uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco
         ' CodigoEmpresa is fixed at 1, so only that company's row is read.
-        Dim sql_Emp_Digitado = ("SELECT  top 1 RasaoSocial, CnpjEmpresa FROM tblDadosEmpresa where CodigoEmpresa ='" & CodigoEmpresa & "'")
+        Dim sql_Emp_Digitado = "SELECT  top 1 RasaoSocial, CnpjEmpresa FROM tblDadosEmpresa where CodigoEmpresa ='" & CodigoEmpresa & "'"
         con = New SqlConnection(con_string)
         Cmd = New SqlCommand(sql_Emp_Digitado, con)
 
@@ -288,7 +288,7 @@ Public Class Form1
             ' paths exactly, trailing backslash included. For example
             ' "C:\Taltedex_\exeSatBelsaRia\Sat.exe" becomes "Sat.exe", then "Sat". The extension
             ' is dropped because Process.ProcessName has none.
-            Dim Arquivo As String = Replace(ArquivoName, "" & Pasta & "", "")
+            Dim Arquivo As String = Replace(ArquivoName, Pasta, "")
             Execultavel = Replace(Arquivo, ".exe", "")
             Dim ArquivoSemExtensao As String = Replace(ArquivoName, ".exe", "")
             KillExecultavel(IO.Path.GetFileName(ArquivoSemExtensao))

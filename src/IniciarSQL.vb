@@ -14,7 +14,7 @@ Module IniciarSQL
     ''' This is built once when the module starts, so later changes to the settings are not picked
     ''' up.
     ''' </summary>
-    Dim strCon As String = "server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco & ""
+    Dim strCon As String = "server = " & My.Settings.Local_Servidor & ";database = " & My.Settings.Nome_Banco & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco
     Dim con As New SqlConnection(strCon)
     Dim versaoAtualBanco As String = "01.01.0002"
 
@@ -54,7 +54,7 @@ Module IniciarSQL
     Public Function CarregarBancosEncontrados()
         ' No database is named, so this only tests the server and credentials. The connection is
         ' disposed whether or not it opens.
-        Dim con As SqlConnection = New SqlConnection("server = " & My.Settings.Local_Servidor & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco & "")
+        Dim con As SqlConnection = New SqlConnection("server = " & My.Settings.Local_Servidor & "; uid = " & My.Settings.Usuario_Banco & "; pwd = " & My.Settings.Senha_Banco)
         Try
             con.Open()
             Return True
