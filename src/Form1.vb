@@ -106,8 +106,6 @@ Public Class Form1
     Private Function CarregarDadosEmpresaAoIniciar()
         Dim CodigoEmpresa As Integer = 1
         Dim con_string As String = "server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco
-        Dim banco As String = "server = " + My.Settings.Local_Servidor + ";database = " + My.Settings.Nome_Banco + ";
-        uid = " + My.Settings.Usuario_Banco + "; pwd = " + My.Settings.Senha_Banco
         ' CodigoEmpresa is fixed at 1, so only that company's row is read.
         Dim sql_Emp_Digitado = "SELECT  top 1 RasaoSocial, CnpjEmpresa FROM tblDadosEmpresa where CodigoEmpresa ='" & CodigoEmpresa & "'"
         con = New SqlConnection(con_string)
@@ -217,7 +215,6 @@ Public Class Form1
                 Dim Execultavel As String
                 Execultavel = BuscarNomeExeBelsaRia("C:\Taltedex_\exeSatBelsaRia\")
 
-                Dim Verificador As Integer = 0
                 Dim Processo As Process
                 For Each Processo In Process.GetProcesses
                     If Processo.ProcessName = Execultavel Then
@@ -249,7 +246,6 @@ Public Class Form1
                 Dim Execultavel As String
                 Execultavel = BuscarNomeExeBelsaRia("C:\Taltedex_\exeImpressaoBelsaRia\")
 
-                Dim Verificador As Integer = 0
                 Dim Processo As Process
                 For Each Processo In Process.GetProcesses
                     If Processo.ProcessName = Execultavel Then

@@ -124,10 +124,7 @@ Public Class formBancoDados
     Public Function DescriptografarAcessobancoDados()
         Dim sr As StreamReader
         Dim line As String
-        Dim codArquvio As Integer = 0
         Dim novaLinha As String = ""
-
-        Dim DadoCriptografado As String = ""
 
         If File.Exists("C:\Taltedex_\Banco\AcessoBancoDadosSistema.txt") Then
 
